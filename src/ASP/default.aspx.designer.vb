@@ -8,7 +8,6 @@ Partial Public Class admin_exportpasswords_default_aspx
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents Head1 As Global.System.Web.UI.HtmlControls.HtmlHead
 
     '''<summary>
     '''Control litHead.
@@ -17,7 +16,6 @@ Partial Public Class admin_exportpasswords_default_aspx
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents litHead As Global.System.Web.UI.WebControls.Literal
 
     '''<summary>
     '''Control Image2.
@@ -26,7 +24,6 @@ Partial Public Class admin_exportpasswords_default_aspx
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents Image2 As Global.System.Web.UI.WebControls.Image
 
     '''<summary>
     '''Control ExportOptions.
@@ -35,7 +32,6 @@ Partial Public Class admin_exportpasswords_default_aspx
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents ExportOptions As Global.System.Web.UI.WebControls.RadioButtonList
 
     '''<summary>
     '''Control AddAuditRecords.
@@ -44,7 +40,6 @@ Partial Public Class admin_exportpasswords_default_aspx
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents AddAuditRecords As Global.System.Web.UI.WebControls.CheckBox
 
     '''<summary>
     '''Control ExportButton.
@@ -53,7 +48,6 @@ Partial Public Class admin_exportpasswords_default_aspx
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents ExportButton As Global.System.Web.UI.WebControls.LinkButton
 
     '''<summary>
     '''Control FormattedCSVButton.
@@ -62,7 +56,6 @@ Partial Public Class admin_exportpasswords_default_aspx
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents FormattedCSVButton As Global.System.Web.UI.WebControls.LinkButton
 
     '''<summary>
     '''Control KeePassCSVButton.
@@ -71,7 +64,6 @@ Partial Public Class admin_exportpasswords_default_aspx
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents KeePassCSVButton As Global.System.Web.UI.WebControls.LinkButton
 
     '''<summary>
     '''Control form1.
@@ -80,6 +72,5 @@ Partial Public Class admin_exportpasswords_default_aspx
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents form1 As Global.System.Web.UI.HtmlControls.HtmlForm
 End Class
 End Namespace

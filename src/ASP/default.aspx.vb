@@ -6,6 +6,7 @@ Imports Telerik.Web.UI
 Namespace ASP
 Partial Public Class admin_exportpasswords_default_aspx
     Inherits Global.admin_exportpasswords_default
+    Implements System.Web.SessionState.IRequiresSessionState
 
     ''' <summary>
     ''' Filled on the first construction and shared by every later instance of the page.
