@@ -61,51 +61,54 @@ Partial Class admin_exportpasswords_default
         Dim _filename2 As String = Session("UserID").Replace("\", "-")
         Dim _contentType As String
 
-        ' write contents to csv file
-        If File.Exists(_directoryPath & "upload\results-" & _filename2 & ".csv") = True Then
-            File.Delete(_directoryPath & "upload\results-" & _filename2 & ".csv")
-        End If
+        Try
+            ' write contents to csv file
+            If File.Exists(_directoryPath & "upload\results-" & _filename2 & ".csv") = True Then
+                File.Delete(_directoryPath & "upload\results-" & _filename2 & ".csv")
+            End If
 
-        File.WriteAllText(_directoryPath & "\upload\results-" & _filename2 & ".csv", _generatedCSVString)
+            File.WriteAllText(_directoryPath & "\upload\results-" & _filename2 & ".csv", _generatedCSVString)
 
 
-        ' Zip up results file
-        Response.Clear()
-        Response.BufferOutput = False
+            ' Zip up results file
+            Response.Clear()
+            Response.BufferOutput = False
 
-        _filename1 = String.Format("results-{0}.zip", DateTime.Now.ToString("yyyy-MMM-dd-HHmmss"))
-        _contentType = "application/zip"
+            _filename1 = String.Format("results-{0}.zip", DateTime.Now.ToString("yyyy-MMM-dd-HHmmss"))
+            _contentType = "application/zip"
 
-        Response.ContentType = _contentType
-        Response.AddHeader("content-disposition", "inline; filename=""" & _filename1 & """")
+            Response.ContentType = _contentType
+            Response.AddHeader("content-disposition", "inline; filename=""" & _filename1 & """")
 
-        If File.Exists(_directoryPath & "upload\results-" & _filename2 & ".csv") = True Then
+            If File.Exists(_directoryPath & "upload\results-" & _filename2 & ".csv") = True Then
 
-            Using zip As ZipFile = New ZipFile()
-                zip.Password = Session("ZipProtection")
+                Using zip As ZipFile = New ZipFile()
+                    zip.Password = Session("ZipProtection")
 
-                If System.Web.HttpContext.Current.Session("FIPSMode") = True Then
-                    ' don't use AES encryption as this is not FIPS compliant
-                Else
-                    zip.Encryption = EncryptionAlgorithm.WinZipAes256
-                End If
+                    If System.Web.HttpContext.Current.Session("FIPSMode") = True Then
+                        ' don't use AES encryption as this is not FIPS compliant
+                    Else
+                        zip.Encryption = EncryptionAlgorithm.WinZipAes256
+                    End If
 
-                zip.AddFile(_directoryPath & "upload\results-" & _filename2 & ".csv", "")
-                zip.Save(Response.OutputStream)
-            End Using
+                    zip.AddFile(_directoryPath & "upload\results-" & _filename2 & ".csv", "")
+                    zip.Save(Response.OutputStream)
+                End Using
 
-        End If
+            End If
 
-        ' Delete our csv file
-        If File.Exists(_directoryPath & "upload\results-" & _filename2 & ".csv") = True Then
-            File.Delete(_directoryPath & "upload\results-" & _filename2 & ".csv")
-        End If
+        Finally
+            ' Delete our csv file
+            If File.Exists(_directoryPath & "upload\results-" & _filename2 & ".csv") = True Then
+                File.Delete(_directoryPath & "upload\results-" & _filename2 & ".csv")
+            End If
 
-        _dt.Dispose()
-        Session.Remove("ZipProtection")
+            _dt.Dispose()
+            Session.Remove("ZipProtection")
 
-        Session("ReportRunning") = False
-        Session("ExportingAllPasswordsFromAdmin") = False
+            Session("ReportRunning") = False
+            Session("ExportingAllPasswordsFromAdmin") = False
+        End Try
 
         ' can't use Response.End, only this method - set in web.config for httphandlers so zip file transmits properly, without an error on the client side complaining about corruption of zip file
         HttpContext.Current.Response.End()
@@ -148,54 +151,57 @@ Partial Class admin_exportpasswords_default
         Dim _filename2 As String = Session("UserID").Replace("\", "-")
         Dim _contentType As String
 
-        ' write contents to csv file
-        If File.Exists(_directoryPath & "upload\results-" & _filename2 & ".csv") = True Then
-            File.Delete(_directoryPath & "upload\results-" & _filename2 & ".csv")
-        End If
+        Try
+            ' write contents to csv file
+            If File.Exists(_directoryPath & "upload\results-" & _filename2 & ".csv") = True Then
+                File.Delete(_directoryPath & "upload\results-" & _filename2 & ".csv")
+            End If
 
-        File.WriteAllText(_directoryPath & "\upload\results-" & _filename2 & ".csv", _generatedCSVString)
-
-
-        ' Zip up results file
-        Response.Clear()
-        Response.BufferOutput = False
-
-        _filename1 = String.Format("results-{0}.zip", DateTime.Now.ToString("yyyy-MMM-dd-HHmmss"))
-        _contentType = "application/zip"
-
-        Response.ContentType = _contentType
-        Response.AddHeader("content-disposition", "inline; filename=""" & _filename1 & """")
-
-        If File.Exists(_directoryPath & "upload\results-" & _filename2 & ".csv") = True Then
-
-            Using zip As ZipFile = New ZipFile()
-                zip.Password = Session("ZipProtection")
-
-                If System.Web.HttpContext.Current.Session("FIPSMode") = True Then
-                    ' don't use AES encryption as this is not FIPS compliant
-                Else
-                    zip.Encryption = EncryptionAlgorithm.WinZipAes256
-                End If
+            File.WriteAllText(_directoryPath & "\upload\results-" & _filename2 & ".csv", _generatedCSVString)
 
 
-                zip.AddFile(_directoryPath & "upload\results-" & _filename2 & ".csv", "")
-                zip.Save(Response.OutputStream)
-            End Using
+            ' Zip up results file
+            Response.Clear()
+            Response.BufferOutput = False
 
-        End If
+            _filename1 = String.Format("results-{0}.zip", DateTime.Now.ToString("yyyy-MMM-dd-HHmmss"))
+            _contentType = "application/zip"
 
-        Response.Close()
+            Response.ContentType = _contentType
+            Response.AddHeader("content-disposition", "inline; filename=""" & _filename1 & """")
 
-        ' Delete our csv file - as we can no longer reference it after the prev (close) method
-        If File.Exists(_directoryPath & "upload\results-" & _filename2 & ".csv") = True Then
-            File.Delete(_directoryPath & "upload\results-" & _filename2 & ".csv")
-        End If
+            If File.Exists(_directoryPath & "upload\results-" & _filename2 & ".csv") = True Then
 
-        _dt.Dispose()
-        Session.Remove("ZipProtection")
+                Using zip As ZipFile = New ZipFile()
+                    zip.Password = Session("ZipProtection")
 
-        Session("ReportRunning") = False
-        Session("ExportingAllPasswordsFromAdmin") = False
+                    If System.Web.HttpContext.Current.Session("FIPSMode") = True Then
+                        ' don't use AES encryption as this is not FIPS compliant
+                    Else
+                        zip.Encryption = EncryptionAlgorithm.WinZipAes256
+                    End If
+
+
+                    zip.AddFile(_directoryPath & "upload\results-" & _filename2 & ".csv", "")
+                    zip.Save(Response.OutputStream)
+                End Using
+
+            End If
+
+            Response.Close()
+
+        Finally
+            ' Delete our csv file - as we can no longer reference it after the prev (close) method
+            If File.Exists(_directoryPath & "upload\results-" & _filename2 & ".csv") = True Then
+                File.Delete(_directoryPath & "upload\results-" & _filename2 & ".csv")
+            End If
+
+            _dt.Dispose()
+            Session.Remove("ZipProtection")
+
+            Session("ReportRunning") = False
+            Session("ExportingAllPasswordsFromAdmin") = False
+        End Try
 
         ' can't use Response.End, only this method - set in web.config for httphandlers so zip file transmits properly, without an error on the client side complaining about corruption of zip file
         HttpContext.Current.Response.End()

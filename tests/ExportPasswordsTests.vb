@@ -51,7 +51,8 @@ Public Class ExportPasswordsTests
 
     <Fact>
     Public Sub ExportsSharedPasswordsAsFormattedCsv()
-        Using zip As ZipFile = New SiteUser(Admin).Export("FormattedCSV", "zip-secret", True)
+        Dim user As New SiteUser(Admin)
+        Using zip As ZipFile = user.Export("FormattedCSV", "zip-secret", True)
             Dim entry As ZipEntry = zip.Single()
             Assert.Equal("results-DOMAIN-admin.csv", entry.FileName)
             Assert.Throws(Of BadPasswordException)(Function() SiteUser.ReadEntry(entry, "other"))
@@ -61,16 +62,22 @@ Public Class ExportPasswordsTests
                          """Websites"",""Mail"",""bob"",""mail-secret"","""","""","""","""","""",""""" & vbCrLf, SiteUser.ReadEntry(entry, "zip-secret"))
         End Using
         Assert.Empty(Directory.GetFiles(UploadFolder, "*.csv"))
+        ' Posted again with no zip password stored, the export fails and leaves no CSV behind.
+        user.Export("FormattedCSV", Nothing, True).Dispose()
+        Assert.Empty(Directory.GetFiles(UploadFolder, "*.csv"))
     End Sub
 
     <Fact>
     Public Sub ExportsSharedPasswordsAsKeePassCsv()
-        Using zip As ZipFile = New SiteUser(Admin).Export("KeePassCSV", "zip-secret", True)
+        Dim user As New SiteUser(Admin)
+        Using zip As ZipFile = user.Export("KeePassCSV", "zip-secret", True)
             Dim csv As String = SiteUser.ReadEntry(zip.Single(), "zip-secret")
             Assert.StartsWith("""Account"",""Login Name"",""Password"",""Web Site"",""Comments""" & vbCrLf & """Database"",""sa"",""db-secret"",", csv)
             Assert.EndsWith(vbCrLf & """Mail"",""bob"",""mail-secret"","""",""""" & vbCrLf, csv)
             Assert.DoesNotContain("private-secret", csv)
         End Using
+        Assert.Empty(Directory.GetFiles(UploadFolder, "*.csv"))
+        user.Export("KeePassCSV", Nothing, True).Dispose()
         Assert.Empty(Directory.GetFiles(UploadFolder, "*.csv"))
     End Sub
 

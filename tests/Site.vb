@@ -32,10 +32,10 @@ Public Class SiteUser
         Return Text(Post("/zipprotection.aspx", window, New Dictionary(Of String, String) From {{"ZipPassword", password}, {"OKButton", "OK"}}))
     End Function
 
-    ' The Export link with a format chosen, the zip window, then the postback it has the page make.
+    ' The Export link with a format chosen, the zip window (skipped with no password), then the postback it has the page make.
     Public Function Export(format As String, password As String, addAuditRecords As Boolean) As ZipFile
         Dim page As String = Text([Get](PagePath))
-        StoreZipPassword(password)
+        If password IsNot Nothing Then StoreZipPassword(password)
         Dim fields As New Dictionary(Of String, String) From {{"__EVENTTARGET", format & "Button"}, {"__EVENTARGUMENT", ""}, {"ExportOptions", format}}
         If addAuditRecords Then fields("AddAuditRecords") = "on"
         Return ZipFile.Read(New MemoryStream(Post(PagePath, page, fields).Content.ReadAsByteArrayAsync().Result))
