@@ -89,9 +89,9 @@ Partial Public Class admin_exportpasswords_default_aspx
     Private Function __BuildControlRadScriptManager1() As Telerik.Web.UI.RadScriptManager
         Dim manager As New Telerik.Web.UI.RadScriptManager()
         RadScriptManager1 = manager
-        CType(manager, Control).ID = "RadScriptManager1"
+        manager.ID = "RadScriptManager1"
         ' The value is in seconds, so 3600 lets a partial postback run for up to an hour.
-        CType(manager, ScriptManager).AsyncPostBackTimeout = 3600
+        manager.AsyncPostBackTimeout = 3600
         Return manager
     End Function
 
@@ -132,12 +132,12 @@ Partial Public Class admin_exportpasswords_default_aspx
         Dim manager As New Telerik.Web.UI.RadAjaxManager()
         RadAjaxManager1 = manager
         ' Skin values are applied first so that properties set after this line override them.
-        CType(manager, Control).ApplyStyleSheetSkin(Me)
-        CType(manager, Control).ID = "RadAjaxManager1"
+        manager.ApplyStyleSheetSkin(Me)
+        manager.ID = "RadAjaxManager1"
         ' Passed as a string attribute; this duplicates the one-hour limit on the script manager.
         CType(manager, IAttributeAccessor).SetAttribute("AsyncPostBackTimeout", "3600")
         BuildAjaxSettings(manager.AjaxSettings)
-        BuildAjaxClientEvents(CType(manager, Telerik.Web.UI.RadAjaxControl).ClientEvents)
+        BuildAjaxClientEvents(manager.ClientEvents)
         Return manager
     End Function
 
