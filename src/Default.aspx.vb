@@ -57,30 +57,30 @@ Partial Class admin_exportpasswords_default
         Dim _dt As DataTable = ExportAllPasswords(AddAuditRecords.Checked)
         Dim _generatedCSVString As String = CreateCSVStringForExport(_dt, _folderName, _title, _username, _password, _url, _notes, _customfield1, _customfield2, _customfield3, _customfield4, _includePassword, _exportIDs)
 
-        Dim _filename1 As String
-        Dim _filename2 As String = Session("UserID").Replace("\", "-")
+        Dim _zipFilename As String
+        Dim _userIDForFilename As String = Session("UserID").Replace("\", "-")
         Dim _contentType As String
 
         Try
             ' write contents to csv file
-            If File.Exists(_directoryPath & "upload\results-" & _filename2 & ".csv") = True Then
-                File.Delete(_directoryPath & "upload\results-" & _filename2 & ".csv")
+            If File.Exists(_directoryPath & "upload\results-" & _userIDForFilename & ".csv") = True Then
+                File.Delete(_directoryPath & "upload\results-" & _userIDForFilename & ".csv")
             End If
 
-            File.WriteAllText(_directoryPath & "\upload\results-" & _filename2 & ".csv", _generatedCSVString)
+            File.WriteAllText(_directoryPath & "\upload\results-" & _userIDForFilename & ".csv", _generatedCSVString)
 
 
             ' Zip up results file
             Response.Clear()
             Response.BufferOutput = False
 
-            _filename1 = String.Format("results-{0}.zip", DateTime.Now.ToString("yyyy-MMM-dd-HHmmss"))
+            _zipFilename = String.Format("results-{0}.zip", DateTime.Now.ToString("yyyy-MMM-dd-HHmmss"))
             _contentType = "application/zip"
 
             Response.ContentType = _contentType
-            Response.AddHeader("content-disposition", "inline; filename=""" & _filename1 & """")
+            Response.AddHeader("content-disposition", "inline; filename=""" & _zipFilename & """")
 
-            If File.Exists(_directoryPath & "upload\results-" & _filename2 & ".csv") = True Then
+            If File.Exists(_directoryPath & "upload\results-" & _userIDForFilename & ".csv") = True Then
 
                 Using zip As ZipFile = New ZipFile()
                     zip.Password = Session("ZipProtection")
@@ -91,7 +91,7 @@ Partial Class admin_exportpasswords_default
                         zip.Encryption = EncryptionAlgorithm.WinZipAes256
                     End If
 
-                    zip.AddFile(_directoryPath & "upload\results-" & _filename2 & ".csv", "")
+                    zip.AddFile(_directoryPath & "upload\results-" & _userIDForFilename & ".csv", "")
                     zip.Save(Response.OutputStream)
                 End Using
 
@@ -99,8 +99,8 @@ Partial Class admin_exportpasswords_default
 
         Finally
             ' Delete our csv file
-            If File.Exists(_directoryPath & "upload\results-" & _filename2 & ".csv") = True Then
-                File.Delete(_directoryPath & "upload\results-" & _filename2 & ".csv")
+            If File.Exists(_directoryPath & "upload\results-" & _userIDForFilename & ".csv") = True Then
+                File.Delete(_directoryPath & "upload\results-" & _userIDForFilename & ".csv")
             End If
 
             _dt.Dispose()
@@ -147,30 +147,30 @@ Partial Class admin_exportpasswords_default
         Dim _dt As DataTable = ExportAllPasswordsForKeePass(AddAuditRecords.Checked)
         Dim _generatedCSVString As String = CreateCSVStringForExport(_dt, _folderName, _title, _username, _password, _url, _notes, _customfield1, _customfield2, _customfield3, _customfield4, _includePassword, _exportIDs)
 
-        Dim _filename1 As String
-        Dim _filename2 As String = Session("UserID").Replace("\", "-")
+        Dim _zipFilename As String
+        Dim _userIDForFilename As String = Session("UserID").Replace("\", "-")
         Dim _contentType As String
 
         Try
             ' write contents to csv file
-            If File.Exists(_directoryPath & "upload\results-" & _filename2 & ".csv") = True Then
-                File.Delete(_directoryPath & "upload\results-" & _filename2 & ".csv")
+            If File.Exists(_directoryPath & "upload\results-" & _userIDForFilename & ".csv") = True Then
+                File.Delete(_directoryPath & "upload\results-" & _userIDForFilename & ".csv")
             End If
 
-            File.WriteAllText(_directoryPath & "\upload\results-" & _filename2 & ".csv", _generatedCSVString)
+            File.WriteAllText(_directoryPath & "\upload\results-" & _userIDForFilename & ".csv", _generatedCSVString)
 
 
             ' Zip up results file
             Response.Clear()
             Response.BufferOutput = False
 
-            _filename1 = String.Format("results-{0}.zip", DateTime.Now.ToString("yyyy-MMM-dd-HHmmss"))
+            _zipFilename = String.Format("results-{0}.zip", DateTime.Now.ToString("yyyy-MMM-dd-HHmmss"))
             _contentType = "application/zip"
 
             Response.ContentType = _contentType
-            Response.AddHeader("content-disposition", "inline; filename=""" & _filename1 & """")
+            Response.AddHeader("content-disposition", "inline; filename=""" & _zipFilename & """")
 
-            If File.Exists(_directoryPath & "upload\results-" & _filename2 & ".csv") = True Then
+            If File.Exists(_directoryPath & "upload\results-" & _userIDForFilename & ".csv") = True Then
 
                 Using zip As ZipFile = New ZipFile()
                     zip.Password = Session("ZipProtection")
@@ -182,7 +182,7 @@ Partial Class admin_exportpasswords_default
                     End If
 
 
-                    zip.AddFile(_directoryPath & "upload\results-" & _filename2 & ".csv", "")
+                    zip.AddFile(_directoryPath & "upload\results-" & _userIDForFilename & ".csv", "")
                     zip.Save(Response.OutputStream)
                 End Using
 
@@ -192,8 +192,8 @@ Partial Class admin_exportpasswords_default
 
         Finally
             ' Delete our csv file - as we can no longer reference it after the prev (close) method
-            If File.Exists(_directoryPath & "upload\results-" & _filename2 & ".csv") = True Then
-                File.Delete(_directoryPath & "upload\results-" & _filename2 & ".csv")
+            If File.Exists(_directoryPath & "upload\results-" & _userIDForFilename & ".csv") = True Then
+                File.Delete(_directoryPath & "upload\results-" & _userIDForFilename & ".csv")
             End If
 
             _dt.Dispose()
