@@ -59,7 +59,6 @@ Partial Class admin_exportpasswords_default
 
         Dim _zipFilename As String
         Dim _userIDForFilename As String = Session("UserID").Replace("\", "-")
-        Dim _contentType As String
 
         Try
             ' write contents to csv file
@@ -75,9 +74,8 @@ Partial Class admin_exportpasswords_default
             Response.BufferOutput = False
 
             _zipFilename = String.Format("results-{0}.zip", DateTime.Now.ToString("yyyy-MMM-dd-HHmmss"))
-            _contentType = "application/zip"
 
-            Response.ContentType = _contentType
+            Response.ContentType = "application/zip"
             Response.AddHeader("content-disposition", "inline; filename=""" & _zipFilename & """")
 
             If File.Exists(_directoryPath & "upload\results-" & _userIDForFilename & ".csv") = True Then
@@ -149,7 +147,6 @@ Partial Class admin_exportpasswords_default
 
         Dim _zipFilename As String
         Dim _userIDForFilename As String = Session("UserID").Replace("\", "-")
-        Dim _contentType As String
 
         Try
             ' write contents to csv file
@@ -165,9 +162,8 @@ Partial Class admin_exportpasswords_default
             Response.BufferOutput = False
 
             _zipFilename = String.Format("results-{0}.zip", DateTime.Now.ToString("yyyy-MMM-dd-HHmmss"))
-            _contentType = "application/zip"
 
-            Response.ContentType = _contentType
+            Response.ContentType = "application/zip"
             Response.AddHeader("content-disposition", "inline; filename=""" & _zipFilename & """")
 
             If File.Exists(_directoryPath & "upload\results-" & _userIDForFilename & ".csv") = True Then
