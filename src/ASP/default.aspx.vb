@@ -51,8 +51,7 @@ Partial Public Class admin_exportpasswords_default_aspx
 
     <DebuggerNonUserCode()>
     Private Function BuildTitle() As System.Web.UI.HtmlControls.HtmlTitle
-        Dim title As New System.Web.UI.HtmlControls.HtmlTitle()
-        Return title
+        Return New System.Web.UI.HtmlControls.HtmlTitle()
     End Function
 
     <DebuggerNonUserCode()>
@@ -105,8 +104,7 @@ Partial Public Class admin_exportpasswords_default_aspx
 
     <DebuggerNonUserCode()>
     Private Sub BuildExportButtonUpdatedControls(ByVal controls As Telerik.Web.UI.AjaxUpdatedControlsCollection)
-        Dim updated As Telerik.Web.UI.AjaxUpdatedControl = BuildExportButtonUpdatedControl()
-        controls.Add(updated)
+        controls.Add(BuildExportButtonUpdatedControl())
     End Sub
 
     <DebuggerNonUserCode()>
@@ -119,8 +117,7 @@ Partial Public Class admin_exportpasswords_default_aspx
 
     <DebuggerNonUserCode()>
     Private Sub BuildAjaxSettings(ByVal settings As Telerik.Web.UI.AjaxSettingsCollection)
-        Dim setting As Telerik.Web.UI.AjaxSetting = BuildExportButtonAjaxSetting()
-        settings.Add(setting)
+        settings.Add(BuildExportButtonAjaxSetting())
     End Sub
 
     <DebuggerNonUserCode()>
@@ -174,10 +171,8 @@ Partial Public Class admin_exportpasswords_default_aspx
 
     <DebuggerNonUserCode()>
     Private Sub BuildExportOptionItems(ByVal items As System.Web.UI.WebControls.ListItemCollection)
-        Dim formattedItem As System.Web.UI.WebControls.ListItem = BuildFormattedCsvItem()
-        items.Add(formattedItem)
-        Dim keePassItem As System.Web.UI.WebControls.ListItem = BuildKeePassCsvItem()
-        items.Add(keePassItem)
+        items.Add(BuildFormattedCsvItem())
+        items.Add(BuildKeePassCsvItem())
     End Sub
 
     <DebuggerNonUserCode()>
