@@ -11,7 +11,7 @@ psql_admin() { su postgres -c "psql -tAq -c \"$1\""; }
 PGPASSWORD=exportpasswords PGOPTIONS=--client-min-messages=warning psql -h 127.0.0.1 -U exportpasswords -q -f db/schema.sql exportpasswords
 mkdir -p /tmp/exportpasswords-mail
 nginx -p "$PWD" -c nginx.conf -s stop 2>/dev/null || true
-pkill -f fastcgi-mono-server4 && while pgrep -f fastcgi-mono-server4 > /dev/null; do sleep 0.5; done
+pkill -f fastcgi-mono-server4 && while (exec 3<>/dev/tcp/127.0.0.1/9000) 2>/dev/null; do sleep 0.5; done
 MONO_IOMAP=all nohup fastcgi-mono-server4 /applications=/:"$PWD/web" /socket=tcp:127.0.0.1:9000 > /tmp/exportpasswords-fastcgi.log 2>&1 &
 nginx -p "$PWD" -c nginx.conf
 for i in $(seq 60); do
